@@ -184,9 +184,8 @@ Public Class frmRicerca
                     End If
 
                     r.Cells(4).Value = ""
-                    ' Only cells 1 to 3 are joined here, so the filter does not search DESTCF in
-                    ' cell 0.
-                    For i = 1 To 3
+                    ' Cells 0 to 3 are joined here, so the filter also finds DESTCF in cell 0.
+                    For i = 0 To 3
                         r.Cells(4).Value = r.Cells(4).Value & " " & r.Cells(i).Value
                     Next
 
