@@ -24,7 +24,7 @@ Public Class Recordset
     Public EOF As Boolean
 
     ''' <summary>Sends the SQL to the driver as given; only forward-only reading is offered.</summary>
-    Public Sub Open(ByVal Source As String, ByVal ActiveConnection As Connection, Optional ByVal CursorType As Integer = -1, Optional ByVal LockType As Integer = -1)
+    Public Sub Open(ByVal Source As String, ByVal ActiveConnection As Connection, ByVal CursorType As Integer, ByVal LockType As Integer)
         Dati = New OdbcCommand(Source, ActiveConnection.Cn).ExecuteReader()
         MoveNext()
     End Sub
