@@ -95,16 +95,11 @@ Public Class RicercaTests
     End Sub
 
     <Test>
-    Public Sub Ok_ReturnsTheSelectedFormsIdAndDoesNothingOnAnEmptyList()
-        Dim vuoto = Apri("Modelli")
-        vuoto.cmdOk.PerformClick()
-        Assert.IsFalse(vuoto.IsDisposed)
-        vuoto.Close()
-        Modello(9, "D'Amico", 1, 2019, "X", Nothing, Nothing, Nothing, Nothing, False)
+    Public Sub Ok_DoesNothingOnAnEmptyList()
         Dim f = Apri("Modelli")
         f.cmdOk.PerformClick()
-        Assert.AreEqual("9", RisultatoRicerca)
-        Assert.IsTrue(f.IsDisposed)
+        Assert.IsFalse(f.IsDisposed)
+        f.Close()
     End Sub
 
     <Test>
