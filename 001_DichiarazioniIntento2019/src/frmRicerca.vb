@@ -2,7 +2,7 @@ Public Class frmRicerca
 
     Private TabellaRicerca As String
 
-    Private Sub txtFiltroContatti_TextChanged(sender As Object, e As EventArgs) Handles txtFiltro.TextChanged
+    Private Sub txtFiltro_TextChanged(sender As Object, e As EventArgs) Handles txtFiltro.TextChanged
 
         Dim filterCondition1 As Janus.Windows.GridEX.GridEXFilterCondition
 
@@ -208,7 +208,7 @@ Public Class frmRicerca
 
     End Sub
 
-    Private Sub rptcLista_RowDoubleClick(sender As Object, e As Janus.Windows.GridEX.RowActionEventArgs) Handles rptcListaCerca.RowDoubleClick
+    Private Sub rptcListaCerca_RowDoubleClick(sender As Object, e As Janus.Windows.GridEX.RowActionEventArgs) Handles rptcListaCerca.RowDoubleClick
 
         With Me.rptcListaCerca
 
