@@ -4,12 +4,9 @@ Public Class frmRicerca
 
     Private Sub txtFiltro_TextChanged(sender As Object, e As EventArgs) Handles txtFiltro.TextChanged
 
-        Dim filterCondition1 As Janus.Windows.GridEX.GridEXFilterCondition
-
         ' Filters on the hidden "fulltext" column, so every layout built below must add a column
         ' with that exact name.
-        filterCondition1 = New Janus.Windows.GridEX.GridEXFilterCondition(Me.rptcListaCerca.RootTable.Columns("fulltext"), Janus.Windows.GridEX.ConditionOperator.Contains, Me.txtFiltro.Text)
-        Me.rptcListaCerca.RootTable.FilterCondition = filterCondition1
+        Me.rptcListaCerca.RootTable.FilterCondition = New Janus.Windows.GridEX.GridEXFilterCondition(Me.rptcListaCerca.RootTable.Columns("fulltext"), Janus.Windows.GridEX.ConditionOperator.Contains, Me.txtFiltro.Text)
 
     End Sub
 
