@@ -109,8 +109,8 @@ Public Class frmRicerca
                         End If
                     End If
 
-                    ' Search text is the visible cells 1 to 6 joined with a leading space, e.g. "
-                    ' 5 2019 X Y Rossi Mario" when both codes are "X" and "Y". The hidden ID in
+                    ' Search text is the visible cells 1 to 6 joined with a leading space, e.g.
+                    ' " 5 2019 X Y Rossi Mario" when both codes are "X" and "Y". The hidden ID in
                     ' cell 0 is left out.
                     r.Cells(7).Value = ""
                     For i = 1 To 6
